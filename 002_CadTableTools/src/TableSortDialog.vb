@@ -309,7 +309,7 @@ Partial Friend Class TableSortDialog
         'if both compared items are numbers - sort numeric order, else sort text
         For Each prow As DataGridViewRow In SortColumnsGrid.Rows
             If prow.Visible AndAlso prow.Cells(1).Value <> md_Commands.NoSortHeader Then
-                Dim sortAsc As Boolean = prow.Cells(1).Value Like md_Commands.AscSortHeader ' or in this case => sortDesc for simplicity ' 
+                Dim sortAsc As Boolean = prow.Cells(1).Value Like md_Commands.DescSortHeader ' True sorts descending: every return below reverses the order when it is set
                 ' Converts the table column into the index of that column's entry in the row list.
                 Dim colIndex As Integer = CInt(prow.Tag) - fromCol
                 Dim val1 As String = row1(colIndex)(0).ToString

@@ -10,6 +10,10 @@ Public Class md_Commands
     Friend Shared LicensedResult As String = "NEW"
     Public Shared IsVersion17 As Boolean
     Public Shared mTableID As ObjectId
+    ' The sort choices the dialog's menu offers for a column.
+    Public Shared NoSortHeader As String = "No sort"
+    Public Shared AscSortHeader As String = "Ascending"
+    Public Shared DescSortHeader As String = "Descending"
     ''' <summary>
     ''' Reads ACADVER and returns True only when its first four characters parse as a number no
     ''' greater than maxversion. A missing variable or an unparsable prefix returns False. For
@@ -63,6 +67,7 @@ Public Class md_Commands
                         mTable = mTR.GetObject(oID, OpenMode.ForWrite)
 
                         myDrag.LoadTable(mTable, mDwg)
+                        mTableID = Nothing
 
                         Bricscad.ApplicationServices.Application.ShowModalDialog(myDrag)
 
@@ -70,6 +75,9 @@ Public Class md_Commands
                             ' Only OK keeps the sorted table. Any other dialog result rolls back
                             ' the sort.
                             mTR.Commit()
+                        End If
+                        If mTableID <> Nothing Then
+                            AddHandler mDwg.Document.ImpliedSelectionChanged, AddressOf eClearSubSelection
                         End If
 
                     End If

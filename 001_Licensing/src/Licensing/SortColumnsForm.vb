@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry
 Imports acadApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Imports Autodesk.AutoCAD.DatabaseServices
-Imports PELREDEX_AutoCAD
+Imports JTBW_AutoCAD
 Imports App.Strings
 Namespace Licensing
 Friend Class SortColumnsForm
