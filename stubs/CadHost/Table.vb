@@ -36,17 +36,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Enum TableCellType
         TextCell = 1
-        BlockCell = 2
     End Enum
 
     Public Enum DataType
         Unknown = 0
-        [String] = 1
     End Enum
 
     Public Enum FormatOption
-        ForEditing = 1
-        IgnoreMtextFormat = 2
+        IgnoreMtextFormat = 1
     End Enum
 
     ''' <summary>CopyFrom copies every cell whole; no part of it is skipped.</summary>
