@@ -111,7 +111,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>The ids of the entities that are still in the drawing and not erased.</summary>
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Dim db As Database = ObjectId.Database
-            Return Ids.Where(Function(id) db.Objects.ContainsKey(id.Handle) AndAlso Not db.Objects(id.Handle).IsErased).GetEnumerator()
+            Return Ids.Where(Function(id) db.Find(id.Handle) IsNot Nothing).GetEnumerator()
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -142,6 +142,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Objects.Add(NextHandle, obj)
             NextHandle += 1
             Return obj.ObjectId
+        End Function
+
+        ''' <summary>The object under the handle, or Nothing when there is none or it is erased.</summary>
+        Friend Function Find(handle As Long) As DBObject
+            Dim obj As DBObject = Nothing
+            Objects.TryGetValue(handle, obj)
+            Return If(obj IsNot Nothing AndAlso Not obj.IsErased, obj, Nothing)
         End Function
 
         Friend Function GetObject(id As ObjectId) As DBObject

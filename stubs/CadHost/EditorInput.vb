@@ -93,13 +93,13 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Function GetEntity(options As PromptEntityOptions) As PromptEntityResult
             Do
                 WriteMessage(vbLf & options.Message & ": ")
-                Dim line As String = Console.ReadLine()
-                If line Is Nothing OrElse line.Trim() = ChrW(27) Then Return New PromptEntityResult(PromptStatus.Cancel, ObjectId.Null)
-                If line.Trim() = "" AndAlso options.AllowNone Then Return New PromptEntityResult(PromptStatus.None, ObjectId.Null)
+                Dim line As String = Console.ReadLine()?.Trim()
+                If line Is Nothing OrElse line = ChrW(27) Then Return New PromptEntityResult(PromptStatus.Cancel, ObjectId.Null)
+                If line = "" AndAlso options.AllowNone Then Return New PromptEntityResult(PromptStatus.None, ObjectId.Null)
                 Dim handle As Long
-                Dim picked As DBObject = Nothing
-                If Long.TryParse(line, handle) AndAlso Document.Database.Objects.TryGetValue(handle, picked) AndAlso TypeOf picked Is Entity AndAlso Not picked.IsErased Then
-                    If Allows(options, CType(picked, Entity)) Then Return New PromptEntityResult(PromptStatus.OK, picked.ObjectId)
+                Dim picked As Entity = If(Long.TryParse(line, handle), TryCast(Document.Database.Find(handle), Entity), Nothing)
+                If picked IsNot Nothing Then
+                    If Allows(options, picked) Then Return New PromptEntityResult(PromptStatus.OK, picked.ObjectId)
                     WriteMessage(vbLf & options.RejectMessage)
                 Else
                     WriteMessage(vbLf & "No entity has that handle.")

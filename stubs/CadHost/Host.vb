@@ -22,15 +22,15 @@ Module Host
         Dim commands = plugin.GetTypes().SelectMany(Function(t) t.GetMethods()).
             Where(Function(m) m.GetCustomAttribute(Of CommandMethodAttribute)() IsNot Nothing).
             ToDictionary(Function(m) m.GetCustomAttribute(Of CommandMethodAttribute)().GlobalName, StringComparer.OrdinalIgnoreCase)
-        Dim line As String = Console.ReadLine()
+        Dim line As String = Console.ReadLine()?.Trim()
         Do While line IsNot Nothing
             Console.Write(vbLf & "Command: " & line)
-            If commands.ContainsKey(line.Trim()) Then
-                commands(line.Trim()).Invoke(Nothing, Nothing)
-            ElseIf line.Trim() <> "" Then
-                Console.Write(vbLf & "Unknown command """ & line.Trim() & """.")
+            If commands.ContainsKey(line) Then
+                commands(line).Invoke(Nothing, Nothing)
+            ElseIf line <> "" Then
+                Console.Write(vbLf & "Unknown command """ & line & """.")
             End If
-            line = Console.ReadLine()
+            line = Console.ReadLine()?.Trim()
         Loop
         apps.ForEach(Sub(a) a.Terminate())
         Console.WriteLine()
