@@ -12,7 +12,7 @@ Partial Friend Class TableSortDialog
     Private Sub frmSelectSortColumns_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The checkbox starts from the saved setting; cmdOK_Click writes it back.
         NaturalSortCheck.Checked = My.Settings.NaturalSorting
-        If _formShown Then
+        If Not _formShown Then
             StartPosition = FormStartPosition.CenterParent
             _formShown = True
         Else
