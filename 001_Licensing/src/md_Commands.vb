@@ -118,6 +118,7 @@ Public Class md_Commands
 			value = value.Replace(StringTable.GetString57(), StringTable.GetString38())
 			value = value.Replace(StringTable.GetString58(), StringTable.GetString38())
 			Dim t() As String = value.Split("'"c)
+			flag = IsNumeric(t(0)) AndAlso IsNumeric(t(1))
 			If Not IsNumeric(t(0)) Then Return 0
 			If Not IsNumeric(t(1)) Then Return 0
 			Return Val(t(0)) * 12 + Val(t(1))

@@ -223,25 +223,27 @@ Friend Class SortColumnsForm
                 Dim value As Object = currentCell.Value
 
                 ' A cell without a value is read as a block. Its sort text is the value of the
-                ' first non-constant, visible attribute. Any failure gives the GetString38 text.
+                ' first non-constant, visible attribute. No such attribute, or any failure, gives the
+                ' GetString38 text.
                 If value Is Nothing Then
                     Try
                         ' It is a block.
                         Dim BId = currentCell.BlockTableRecordId
                         Dim btr As BlockTableRecord = mDrawing.Transaction.GetObject(BId, OpenMode.ForRead)
                         Dim o As ObjectId
+                        Dim adef As AttributeDefinition = Nothing
 
                         ' Find a visible text attribute.
                         For Each o In btr
-                            Dim adef As AttributeDefinition = _
-                                TryCast(mDrawing.Transaction.GetObject(o, OpenMode.ForWrite), AttributeDefinition)
+                            adef = _
+                                TryCast(mDrawing.Transaction.GetObject(o, OpenMode.ForRead), AttributeDefinition)
 
                             If adef Is Nothing Then Continue For
                             If adef.Constant Then adef = Nothing : Continue For
                             If Not adef.Visible Then adef = Nothing : Continue For
                             Exit For
                         Next o
-                        value = currentCell.GetBlockAttributeValue(o)
+                        value = If(adef Is Nothing, StringTable.GetString38(), currentCell.GetBlockAttributeValue(o))
                     Catch ex As System.Exception
                         value = StringTable.GetString38()
                     End Try
@@ -413,7 +415,7 @@ Friend Class SortColumnsForm
 
                 ' Copy data from source table to target table. Use options.
                 Me.mTable.CopyFrom(tableTmp, options, rngInput, rngTarget)
-                If inputCell.Value = Nothing Then
+                If inputCell.Value Is Nothing Then
                     If inputCell.BlockTableRecordId = Nothing Then
                         ' We will need to reset value, but first set data type to take into account 
                         ' situations when block cell value is a field
@@ -600,9 +602,8 @@ Friend Class SortColumnsForm
                         ElseIf ivalWidth1 > ivalWidth2 Then
                             Return IIf(negVal, -1, 1)
                         Else
-                            ' An equal numeric core ends the comparison here by original position.
-                            ' Later sort columns are not consulted.
-                            Return CompareByLastValue(x, y)
+                            ' An equal numeric core falls through to the next sort column.
+                            Continue For
                         End If
                     End If
                 End If
