@@ -275,7 +275,7 @@ Module TableCopier
                 Dim Attdef As AttributeDefinition
                 Dim Btr As BlockTableRecord = drawing.Transaction.GetObject(btrId, OpenMode.ForRead)
                 For Each AttdefId In Btr
-                    Attdef = TryCast(drawing.Transaction.GetObject(AttdefId, OpenMode.ForWrite), AttributeDefinition)
+                    Attdef = TryCast(drawing.Transaction.GetObject(AttdefId, OpenMode.ForRead), AttributeDefinition)
                     If Not Attdef Is Nothing Then
                         If Attdef.Constant Then
                             Attdef = Nothing
@@ -286,6 +286,7 @@ Module TableCopier
                         End If
                     End If
                 Next
+                If Attdef Is Nothing Then GoTo 2
                 TextOriginal = tableCell.GetBlockAttributeValue(AttdefId)
             Catch ex As Exception
                 GoTo 2
@@ -371,7 +372,7 @@ Module TableCopier
                     For Each items In itemBtr
                         ' Only entities that are attribute definitions are copied. Each value
                         ' is written under the same definition id.
-                        ItemAtributeDefinicion = TryCast(drawing.Transaction.GetObject(items, OpenMode.ForWrite), AttributeDefinition)
+                        ItemAtributeDefinicion = TryCast(drawing.Transaction.GetObject(items, OpenMode.ForRead), AttributeDefinition)
                         If Not ItemAtributeDefinicion Is Nothing Then
                             strAux = oCell.GetBlockAttributeValue(ItemAtributeDefinicion.ObjectId)
                             dCell.SetBlockAttributeValue(ItemAtributeDefinicion.ObjectId, strAux)
@@ -389,7 +390,7 @@ Module TableCopier
             End If
 2:
             'Copiem el contingut llegit de la cel·la 1 a la nova inicialitzada de valor a la cel·la 2
-            If Not oCell.Value = Nothing Then
+            If oCell.Value IsNot Nothing Then
                 dCell.Value = oCell.Value
             End If
 

@@ -192,14 +192,14 @@ Partial Friend Class TableSortDialog
                 Catch ex As Exception
                 End Try
                 ' A Nothing value is handled as a block cell: the first non-constant visible
-                ' attribute definition supplies the text, and any failure gives "".
+                ' attribute definition supplies the text; no such definition, or any failure, gives "".
                 Dim strValue = cell.Value
                 If strValue Is Nothing Then
                     Try
                         attribute = cell.BlockTableRecordId
                         Dim brecordBlock As BlockTableRecord = m_Drawing.Transaction.GetObject(attribute, OpenMode.ForRead)
                         For Each idEnt In brecordBlock
-                            attdef = TryCast(m_Drawing.Transaction.GetObject(idEnt, OpenMode.ForWrite), AttributeDefinition)
+                            attdef = TryCast(m_Drawing.Transaction.GetObject(idEnt, OpenMode.ForRead), AttributeDefinition)
                             If attdef IsNot Nothing Then
                                 If attdef.Constant Then
                                     attdef = Nothing
@@ -210,7 +210,7 @@ Partial Friend Class TableSortDialog
                                 End If
                             End If
                         Next
-                        strValue = cell.GetBlockAttributeValue(idEnt)
+                        strValue = If(attdef Is Nothing, "", cell.GetBlockAttributeValue(idEnt))
                     Catch ex As Exception
                         strValue = ""
                     End Try
@@ -364,11 +364,10 @@ Partial Friend Class TableSortDialog
                             numVal2 = 0
                         End Try
 
-                        ' Equal numbers end the comparison here with the original order, without
-                        ' checking later sort columns.
+                        ' Equal numbers move on to the next sort column.
                         If numVal1 < numVal2 Then Return IIf(sortAsc, 1, -1)
                         If numVal1 > numVal2 Then Return IIf(sortAsc, -1, 1)
-                        Return CompareByLastValue(row1, row2)
+                        Continue For
                     End If
                 End If
                 ' Case is ignored first; only values differing solely in case reach the

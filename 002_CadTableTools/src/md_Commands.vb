@@ -171,9 +171,8 @@ Public Class md_Commands
     End Function
     ''' <summary>
     ''' Returns plain numbers as they are and feet'inches text as inches. For example, 5'6 gives
-    ''' 5*12+6 = 66. flag becomes False only for text that is neither numeric nor contains an
-    ''' apostrophe. Apostrophe text whose parts are not numeric, such as "12'", returns 0 with flag
-    ''' still True.
+    ''' 5*12+6 = 66, and 5'-6.5" gives 66.5. flag becomes False for text that is not numeric
+    ''' and is not feet'inches with numeric parts, such as "12'", which returns 0.
     ''' </summary>
     Public Shared Function Distof(ByVal value As String, ByRef flag As Boolean) As Double
         flag = True
@@ -181,12 +180,13 @@ Public Class md_Commands
             Return (Val(value))
         Else
             If (value Like "*'*") Then
-                value = value.Replace(".", "")
+                value = value.Replace("-", "")
                 value = value.Replace("""", "")
                 Dim values() As String = value.Split("'"c)
                 If (IsNumeric(values(0)) AndAlso IsNumeric(values(1))) Then
                     Return (Val(values(0)) * 12.0 + Val(values(1)))
                 End If
+                flag = False
             Else
                 flag = False
                 Return (0.0)

@@ -74,6 +74,8 @@ Public Class CommandTests
         Assert.True(numeric)
         Assert.Equal(66.0, md_Commands.Distof("5'6""", numeric))
         Assert.True(numeric)
+        Assert.Equal(66.5, md_Commands.Distof("5'6.5""", numeric))
+        Assert.True(numeric)
         Assert.Equal(0.0, md_Commands.Distof("abc", numeric))
         Assert.False(numeric)
     End Sub

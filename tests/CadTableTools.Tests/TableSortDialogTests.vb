@@ -11,11 +11,10 @@ Public Class TableSortDialogTests
     End Function
 
     ''' <summary>Sorts the rows below the header by column A in the given direction.</summary>
-    Private Function SortBelowHeader(id As ObjectId, direction As String, Optional natural As Boolean = False) As DialogResult
+    Private Function SortBelowHeader(id As ObjectId, direction As String) As DialogResult
         Return Sort(id, Sub(f)
                             f.RangeSelector.FirstRowBox.SelectedIndex = 1
                             Choose(f.SortMenu, f.SortColumnsGrid, 0, 1, direction)
-                            f.NaturalSortCheck.Checked = natural
                             f.OkButton.PerformClick()
                         End Sub)
     End Function
@@ -53,24 +52,30 @@ Public Class TableSortDialogTests
 
     <Fact>
     Public Sub SortOrdersNumbersAndFeetInchesByValueThenTextByCaseAndKeepsTiesInOrder()
-        Dim id = AddTable({"h|h", "10|r1", "b|r2", "9|r3", "5'6""|r4", "B|r5", "a|r6", "b|r7"})
+        Dim id = AddTable({"h|h", "10|r1", "b|r2", "9|r3", "5'6""|r4", "B|r5", "a|r6", "b|r7", "|r8"}, Sub(t) t.Cells(8, 0).Value = 0.0)
         Assert.Equal(DialogResult.OK, SortBelowHeader(id, md_Commands.AscSortHeader))
         Dim sorted = ModelSpaceTables().Single()
         Assert.NotEqual(id, sorted)
-        Assert.Equal({"h|h", "9|r3", "10|r1", "5'6""|r4", "a|r6", "B|r5", "b|r2", "b|r7"}, TableRows(sorted))
+        Assert.Equal({"h|h", "0|r8", "9|r3", "10|r1", "5'6""|r4", "a|r6", "B|r5", "b|r2", "b|r7"}, TableRows(sorted))
         Assert.False(Global.CadTableTools.My.Settings.NaturalSorting)
     End Sub
 
     <Fact>
     Public Sub NaturalSortingOrdersTheNumbersInsideTextAndIsSaved()
-        Dim id = AddTable({"h", "item10", "item9", "item1"})
+        Dim id = AddTable({"h|h", "item10|b", "item9|x", "item10|a", "item1|y"})
         Try
-            SortBelowHeader(id, md_Commands.AscSortHeader, natural:=True)
+            Sort(id, Sub(f)
+                         f.RangeSelector.FirstRowBox.SelectedIndex = 1
+                         Choose(f.SortMenu, f.SortColumnsGrid, 0, 1, md_Commands.AscSortHeader)
+                         Choose(f.SortMenu, f.SortColumnsGrid, 1, 1, md_Commands.AscSortHeader)
+                         f.NaturalSortCheck.Checked = True
+                         f.OkButton.PerformClick()
+                     End Sub)
             Assert.True(Global.CadTableTools.My.Settings.NaturalSorting)
         Finally
             Global.CadTableTools.My.Settings.NaturalSorting = False
         End Try
-        Assert.Equal({"h", "item1", "item9", "item10"}, TableRows(ModelSpaceTables().Single()))
+        Assert.Equal({"h|h", "item1|y", "item9|x", "item10|a", "item10|b"}, TableRows(ModelSpaceTables().Single()))
     End Sub
 
     <Fact>
