@@ -6,7 +6,7 @@ Imports JTBW_AutoCAD
 ''' Initialize runs when the add-in loads. It must set md_Commands.JTBW_License, because SORTTABLE
 ''' calls methods on it.
 ''' </summary>
-Public Class StartUp_Class0
+Public Class StartUp
     Implements IExtensionApplication
 
     Public Sub Initialize() Implements IExtensionApplication.Initialize

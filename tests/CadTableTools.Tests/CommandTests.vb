@@ -9,7 +9,7 @@ Public Class CommandTests
 
     <Fact>
     Public Sub LoadingMakesTheLicenceAndWritesTheBannerOnlyWithADrawingOpen()
-        Dim plugin As New StartUp_Class0()
+        Dim plugin As New StartUp()
         plugin.Initialize()
         Assert.NotNull(md_Commands.JTBW_License)
         Dim info = LicenseInitializer.GetAssemblyInfo()
@@ -40,7 +40,7 @@ Public Class CommandTests
 
     <Fact>
     Public Sub SortTableWithTheLicenceRefusedOpensNoDialogAndLeavesTheDrawing()
-        Call New StartUp_Class0().Initialize()
+        Call New StartUp().Initialize()
         Dim id = AddTable({"b", "a"})
         Console.SetIn(New StringReader(id.ToString() & vbLf))
         Using watcher As New ModalWatcher()

@@ -142,7 +142,7 @@ Public Class TableSortDialogTests
 
     <Fact>
     Public Sub ActivateAsksTheLicenceWhichRefusesSoTheButtonStays()
-        Call New StartUp_Class0().Initialize()
+        Call New StartUp().Initialize()
         Dim id = AddTable({"h", "1"})
         RunDialog(Of TableSortDialog)(id,
             Sub(f, t, d)
