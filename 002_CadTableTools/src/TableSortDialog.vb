@@ -77,7 +77,7 @@ Partial Friend Class TableSortDialog
     ' Update the column menu and show only the rows of the selected columns
     Private Sub ucSelectRange_RangeChanged() Handles RangeSelector.ColumnsChanged
         Dim thisHeader As String
-        Dim fromCol, fromRow, toCol, toRow As Integer
+        Dim fromCol, toCol As Integer
 
         ' Only the column bounds are used here; the row arguments are literals.
         RangeSelector.GetRange(0, 0, fromCol, toCol)
@@ -173,7 +173,7 @@ Partial Friend Class TableSortDialog
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Dim fromRow, fromCol, toRow, toCol As Integer
-        Dim attribute, idEnt As ObjectId, attdef As AttributeDefinition
+        Dim blockId, idEnt As ObjectId, attdef As AttributeDefinition
         Dim cell As Cell
 
         RangeSelector.GetRange(fromRow, toRow, fromCol, toCol)
@@ -196,8 +196,8 @@ Partial Friend Class TableSortDialog
                 Dim strValue = cell.Value
                 If strValue Is Nothing Then
                     Try
-                        attribute = cell.BlockTableRecordId
-                        Dim brecordBlock As BlockTableRecord = m_Drawing.Transaction.GetObject(attribute, OpenMode.ForRead)
+                        blockId = cell.BlockTableRecordId
+                        Dim brecordBlock As BlockTableRecord = m_Drawing.Transaction.GetObject(blockId, OpenMode.ForRead)
                         For Each idEnt In brecordBlock
                             attdef = TryCast(m_Drawing.Transaction.GetObject(idEnt, OpenMode.ForRead), AttributeDefinition)
                             If attdef IsNot Nothing Then
@@ -309,7 +309,7 @@ Partial Friend Class TableSortDialog
         'if both compared items are numbers - sort numeric order, else sort text
         For Each prow As DataGridViewRow In SortColumnsGrid.Rows
             If prow.Visible AndAlso prow.Cells(1).Value <> md_Commands.NoSortHeader Then
-                Dim sortAsc As Boolean = prow.Cells(1).Value Like md_Commands.DescSortHeader ' True sorts descending: every return below reverses the order when it is set
+                Dim sortDesc As Boolean = prow.Cells(1).Value Like md_Commands.DescSortHeader ' When True, every return below reverses the order.
                 ' Converts the table column into the index of that column's entry in the row list.
                 Dim colIndex As Integer = CInt(prow.Tag) - fromCol
                 Dim val1 As String = row1(colIndex)(0).ToString
@@ -322,8 +322,8 @@ Partial Friend Class TableSortDialog
                     dblVal2 = md_Commands.Distof(val2, bIsNum)
                     If bIsNum Then
                         'The two are numbers - we sort the values
-                        If dblVal1 > dblVal2 Then Return IIf(sortAsc, -1, 1)
-                        If dblVal1 < dblVal2 Then Return IIf(sortAsc, 1, -1)
+                        If dblVal1 > dblVal2 Then Return IIf(sortDesc, -1, 1)
+                        If dblVal1 < dblVal2 Then Return IIf(sortDesc, 1, -1)
                         Continue For
                     End If
                 End If
@@ -365,17 +365,17 @@ Partial Friend Class TableSortDialog
                         End Try
 
                         ' Equal numbers move on to the next sort column.
-                        If numVal1 < numVal2 Then Return IIf(sortAsc, 1, -1)
-                        If numVal1 > numVal2 Then Return IIf(sortAsc, -1, 1)
+                        If numVal1 < numVal2 Then Return IIf(sortDesc, 1, -1)
+                        If numVal1 > numVal2 Then Return IIf(sortDesc, -1, 1)
                         Continue For
                     End If
                 End If
                 ' Case is ignored first; only values differing solely in case reach the
                 ' case-sensitive checks.
-                If val1.ToUpper() < val2.ToUpper Then Return IIf(sortAsc, 1, -1)
-                If val1.ToUpper > val2.ToUpper Then Return IIf(sortAsc, -1, 1)
-                If val1 < val2 Then Return IIf(sortAsc, 1, -1)
-                If val1 > val2 Then Return IIf(sortAsc, -1, 1)
+                If val1.ToUpper() < val2.ToUpper Then Return IIf(sortDesc, 1, -1)
+                If val1.ToUpper > val2.ToUpper Then Return IIf(sortDesc, -1, 1)
+                If val1 < val2 Then Return IIf(sortDesc, 1, -1)
+                If val1 > val2 Then Return IIf(sortDesc, -1, 1)
             End If
         Next prow
         ' Every sort column is equal, so the original order is kept.
@@ -388,7 +388,7 @@ Partial Friend Class TableSortDialog
     End Sub
 
     'Update the screen (to redraw the table).
-    Private Sub MySendMessage() Handles RangeSelector.RowsChanged, RangeSelector.ColumnsChanged
+    Private Sub RefreshTable() Handles RangeSelector.RowsChanged, RangeSelector.ColumnsChanged
         ' Freezes drawing of the main window during the regen so the table redraws once;
         ' IntPtr.Zero releases the lock.
         md_Commands.LockWindowUpdate(Bricscad.ApplicationServices.Application.MainWindow.Handle)

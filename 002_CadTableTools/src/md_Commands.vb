@@ -55,23 +55,23 @@ Public Class md_Commands
 
                     oID = SelectATable(mDwg)
                     If oID <> Nothing Then
-                        Dim myDrag As New CadTableTools.TableSortDialog
+                        Dim sortDialog As New CadTableTools.TableSortDialog
                         ' ActivateButton is shown whenever Licensed returns something other than
                         ' LicensedResult, even though the licence or trial check above passed.
                         If JTBW_License.Licensed(False, False, True) <> LicensedResult Then
-                            myDrag.ActivateButton.Visible = True
+                            sortDialog.ActivateButton.Visible = True
                         End If
 
                         ' The table is opened for write because the dialog rebuilds it inside this
                         ' same transaction.
                         mTable = mTR.GetObject(oID, OpenMode.ForWrite)
 
-                        myDrag.LoadTable(mTable, mDwg)
+                        sortDialog.LoadTable(mTable, mDwg)
                         mTableID = Nothing
 
-                        Bricscad.ApplicationServices.Application.ShowModalDialog(myDrag)
+                        Bricscad.ApplicationServices.Application.ShowModalDialog(sortDialog)
 
-                        If myDrag.DialogResult = DialogResult.OK Then
+                        If sortDialog.DialogResult = DialogResult.OK Then
                             ' Only OK keeps the sorted table. Any other dialog result rolls back
                             ' the sort.
                             mTR.Commit()
