@@ -324,11 +324,10 @@ Module TableCopier
             Exit Sub
         End Try
 
-        Dim newCell As Cell = dCell
         Try
             'Elimina el contingut de la cel·la 2
             'Cal fer-ho abans per no sobreescriure l'alineació que s'hauria copiat de la cel·la 1
-            newCell.ResetValue()
+            dCell.ResetValue()
         Catch ex As Exception
             LogMessage("" & ex.Message)
         End Try
@@ -401,20 +400,19 @@ Module TableCopier
 
         'Continuem copiant els atributs generals de les cel·les
         Try
-            newCell.BackgroundColor = oCell.BackgroundColor
-            newCell.Style = oCell.Style
-            newCell.ContentColor = oCell.ContentColor
-            newCell.TextHeight = oCell.TextHeight
+            dCell.BackgroundColor = oCell.BackgroundColor
+            dCell.Style = oCell.Style
+            dCell.ContentColor = oCell.ContentColor
+            dCell.TextHeight = oCell.TextHeight
 
             ' Only a True flag is copied. A False source leaves the target's own setting.
             If oCell.IsBackgroundColorNone = True Then
-                newCell.IsBackgroundColorNone = True
+                dCell.IsBackgroundColorNone = True
             End If
 
         Catch ex As Exception
             LogMessage("" & ex.Message)
         End Try
-        newCell = Nothing
 
     End Sub
 End Module
