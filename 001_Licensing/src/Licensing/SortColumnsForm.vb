@@ -369,8 +369,8 @@ Friend Class SortColumnsForm
         ' define options, we won't skip anything
         Dim options As TableCopyOptions = 0
 
-        ' for restoring block content, we will need all info about block cell after CopyFrom() operation
-        Dim spCellBlock As Object = Nothing
+        ' the previous row's values, for the vertical merge check
+        Dim prevDataRow As Object = Nothing
 
         ' detect field "formulas"
         Dim hasFormula As Boolean = False
@@ -382,7 +382,7 @@ Friend Class SortColumnsForm
 
             ' get row of values
             Dim dataRow As List(Of Object) = inputValues(targetArrayIndex)
-            Dim prevTargetCell As CellRange = Nothing
+            Dim prevInputRange As CellRange = Nothing
 
             For col As Integer = selectedColBegin To selectedColEnd
                 ' again to find indexes for old cell
@@ -438,15 +438,15 @@ Friend Class SortColumnsForm
 
 
                 ' merge previously merged range
-                If prevTargetCell = rngInput Then
+                If prevInputRange = rngInput Then
                     ' The left neighbour came from the same source anchor, so the horizontal merge
                     ' is rebuilt on the target.
                     MergeCellsTable(Me.mTable, Me.mTable.Cells(row, col - 1), rngTarget)
                 End If
-                ' spCellBlock is the previous target row's dataRow and is Nothing on the first
-                ' row, so nothing is merged upward across the top of the range.
-                If spCellBlock IsNot Nothing Then
-                    cellInfo = spCellBlock(col - selectedColBegin)
+                ' prevDataRow is Nothing on the first row, so nothing is merged upward across the
+                ' top of the range.
+                If prevDataRow IsNot Nothing Then
+                    cellInfo = prevDataRow(col - selectedColBegin)
                     ' find indexes for current cell
                     targetArrayIndex = cellInfo(1)
                     inputArrayIndex = cellInfo(2)
@@ -457,12 +457,12 @@ Friend Class SortColumnsForm
                     End If
                 End If
 
-                ' preserve info about current range and block arrays
-                prevTargetCell = rngInput
+                ' preserve info about current range
+                prevInputRange = rngInput
             Next col
 
             ' Kept for the vertical merge check on the next row.
-            spCellBlock = dataRow
+            prevDataRow = dataRow
         Next row
 
         ' The original is erased only now, because CopyFrom reads from it for every cell.
