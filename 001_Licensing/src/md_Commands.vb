@@ -46,7 +46,7 @@ Public Class md_Commands
 				Using JTBW_AutoCAD.Commons1.ThisDocument.LockDocument()
 					Using tr
 						Dim cr As CellRange = Nothing
-						Dim st As New Integer
+						Dim st As Integer
 
 						Dim foundSel As Boolean = TableUtilities.GetPickFirstTable(iTableId, cr, st)
 						If foundSel Then

@@ -29,7 +29,6 @@ Public Class ucSelectRange
             EndCol = s.RightColumn
             TopRow = s.TopRow
             BottomRow = s.BottomRow
-            s = Nothing
         Catch ex As System.Exception
             EndCol = TblDB.Columns.Count - 1
             BottomRow = TblDB.Rows.Count - 1
@@ -44,8 +43,7 @@ Public Class ucSelectRange
             FirstRowBox.Items.Add(i + 1)
         Next i
         For i = 0 To TblDB.Columns.Count - 1
-            Dim n = md_Commands.IntegerToHeader(i)
-            FirstColumnBox.Items.Add(n)
+            FirstColumnBox.Items.Add(md_Commands.IntegerToHeader(i))
         Next i
         FirstRowBox.SelectedIndex = TopRow
         FirstColumnBox.SelectedIndex = StartCol
@@ -56,9 +54,8 @@ Public Class ucSelectRange
         StartCol = FirstColumnBox.SelectedIndex
         SecondColumnBox.Items.Clear()
         For i As Integer = 0 To TblDB.Columns.Count - 1
-            Dim n = md_Commands.IntegerToHeader(i)
             If i >= StartCol Then
-                SecondColumnBox.Items.Add(n)
+                SecondColumnBox.Items.Add(md_Commands.IntegerToHeader(i))
             End If
         Next i
         If EndCol < StartCol Then EndCol = StartCol
